@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Reflection
 
 Module Updater
-    Private updateUrl As String = "https://raw.githubusercontent.com/example-user/GetNewCodes/main/publish/"
+    Private updateUrl As String = If(Environment.GetEnvironmentVariable("UPDATE_URL"), "https://raw.githubusercontent.com/example-user/GetNewCodes/main/publish/")
     Private versionFile As String = "version.txt"
     Private installerFile As String = "GetNewCodes.exe"
 

@@ -1,0 +1,5 @@
+Module Program
+    Sub Main()
+        CheckForUpdate()
+    End Sub
+End Module

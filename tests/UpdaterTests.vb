@@ -19,7 +19,8 @@ Public Class UpdaterTests
         Dim folder = Path.Combine(AppContext.BaseDirectory, "publish")
         Environment.SetEnvironmentVariable("UPDATE_URL", "file://" & folder & "/")
         Dim versionFile = Path.Combine(folder, "version.txt")
-        File.Delete(Path.GetTempPath() & "GetNewCodes.exe")
+        Dim installer = Path.Combine(Path.GetTempPath(), "GetNewCodes.exe")
+        File.Delete(installer)
         answer = New Timer With {.Interval = 200, .Enabled = True}
         File.WriteAllText(versionFile, "1.0.0.0")
         CheckForUpdate()
@@ -30,6 +31,6 @@ Public Class UpdaterTests
         File.WriteAllText(versionFile, "2.0")
         CheckForUpdate()
         Assert.AreEqual(";Update;", captions)
-        CollectionAssert.AreEqual(File.ReadAllBytes(Path.Combine(folder, "GetNewCodes.exe")), File.ReadAllBytes(Path.GetTempPath() & "GetNewCodes.exe"))
+        CollectionAssert.AreEqual(File.ReadAllBytes(Path.Combine(folder, "GetNewCodes.exe")), File.ReadAllBytes(installer))
     End Sub
 End Class
